@@ -86,12 +86,12 @@ Public Class namStrings
             End If
 
             Dim oFSt As New System.IO.FileStream(cFile, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite)
+            ' The stream is always positioned at its end before the writer is made, so an append
+            ' writes no second byte order mark, and overwrite mode depends on the file having been
+            ' deleted above; without that delete, old content would stay in front of the new text.
+            oFSt.Seek(0, System.IO.SeekOrigin.End) ''//定位到文件尾,一直追加
             Dim oWt As New System.IO.StreamWriter(oFSt, oEncode)
 
-            ' The stream is always positioned at its end, so overwrite mode depends on the file
-            ' having been deleted above; without that delete, old content would stay in front of
-            ' the new text.
-            oWt.BaseStream.Seek(0, System.IO.SeekOrigin.End) ''//定位到文件尾,一直追加
             oWt.Write(cExpression)
             oWt.Flush()
             oWt.Close()
