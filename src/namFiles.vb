@@ -72,7 +72,7 @@ Public Class namFiles
         Try
             ' When the read failed, l_Binary is Nothing, the call throws ArgumentNullException,
             ' and Nothing is returned.
-            l_TxtStr = Convert.ToBase64String(l_Binary, 0, l_Binary.Length)
+            l_TxtStr = Convert.ToBase64String(l_Binary)
         Catch ex As ArgumentNullException
         End Try
         Return l_TxtStr
