@@ -147,8 +147,7 @@ Public Class namEnvironment
         While nValue >= nBase
             nEncode = CInt(nValue Mod nBase)
             cTemp = bNumStr.Substring(nEncode, 1) + cTemp
-            ' In VB, / is floating-point division, so Floor brings back the integer quotient.
-            nValue = Convert.ToInt64(Math.Floor(nValue / nBase))
+            nValue = nValue \ nBase
         End While
         If nValue > 0 Then
             cTemp = bNumStr.Substring(CInt(nValue), 1) + cTemp
