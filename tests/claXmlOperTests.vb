@@ -25,12 +25,12 @@ Public Class claXmlOperTests
         Dim oXml As New claXmlOper(cFile)
         Assert.Equal("", oXml.AddNewNode("/root/note", "n", False))
         Assert.Equal("", oXml.AddNewNode("/root/tag", New String(,) {{"k", " x "}}, False))
-        Assert.Equal("", oXml.ChangeNodeVal("/root/item", "z", False))
+        Assert.Equal("", oXml.ChangeNodeVal("/root/item[2]", "z", False))
         Assert.Equal("", oXml.ChangeAttrVal("/root/item[2]", New String(,) {{"id", "9"}}, False))
         Assert.Equal("", oXml.DeleNode("/root/item[1]", True))
 
         Dim oSaved As New claXmlOper(cFile)
-        Assert.Equal({"b", "n", ""}, oSaved.GetChilNodesVal("/root"))
+        Assert.Equal({"z", "n", ""}, oSaved.GetChilNodesVal("/root"))
         Assert.Equal("9", oSaved.GetAttrVal("/root/item", "id"))
         Assert.Equal("x", oSaved.GetAttrVal("/root/tag", "k"))
     End Sub
