@@ -72,8 +72,8 @@ Public Class namDates
         Return DateStr
     End Function
     ''' <summary>
-    ''' Each part is subtracted field by field, and every year counts as 365 days. For example,
-    ''' 2009-3-2 9:30 minus 2009-3-1 8:00 with nFlag 3 gives (0*365+1)*24+1 = 25. Any nFlag outside
+    ''' Each part is subtracted field by field, and the years count their real days. For example,
+    ''' 2009-3-2 9:30 minus 2009-3-1 8:00 with nFlag 3 gives (0+1)*24+1 = 25. Any nFlag outside
     ''' 1 to 5 returns 0.
     ''' </summary>
     Public Shared Function TimesMinus(ByVal tTimeEnd As Date, _
@@ -92,18 +92,19 @@ Public Class namDates
             D2 = tTimeEnd.Hour
             Mi2 = tTimeEnd.Minute
             S2 = tTimeEnd.Second
+            Dim nYearDays As Integer = (New Date(Y2, 1, 1) - New Date(Y1, 1, 1)).Days
             Select Case nFlag
                 Case 1 '年
                     ' Only the years are compared, so 2009-12-31 to 2010-1-1 gives 1.
                     nTemp = Y2 - Y1
                 Case 2 '日
-                    nTemp = (Y2 - Y1) * 365 + (M2 - M1)
+                    nTemp = nYearDays + (M2 - M1)
                 Case 3 '小时
-                    nTemp = ((Y2 - Y1) * 365 + (M2 - M1)) * 24 + (D2 - D1)
+                    nTemp = (nYearDays + (M2 - M1)) * 24 + (D2 - D1)
                 Case 4 '分钟
-                    nTemp = (((Y2 - Y1) * 365 + (M2 - M1)) * 24 + (D2 - D1)) * 60 + (Mi2 - Mi1)
+                    nTemp = ((nYearDays + (M2 - M1)) * 24 + (D2 - D1)) * 60 + (Mi2 - Mi1)
                 Case 5 '秒
-                    nTemp = ((((Y2 - Y1) * 365 + (M2 - M1)) * 24 + (D2 - D1)) * 60 + (Mi2 - Mi1)) * 60 + _
+                    nTemp = (((nYearDays + (M2 - M1)) * 24 + (D2 - D1)) * 60 + (Mi2 - Mi1)) * 60 + _
                         (S2 - S1)
             End Select
         Catch ex As Exception

@@ -28,6 +28,7 @@ Public Class namDatesTests
         Assert.Equal(1530, namDates.TimesMinus(dEnd, dStart, 4))
         Assert.Equal(91815, namDates.TimesMinus(dEnd, dStart, 5))
         Assert.Equal(1, namDates.TimesMinus(#1/1/2010#, #12/31/2009#, 1))
+        Assert.Equal(1, namDates.TimesMinus(#1/1/2009#, #12/31/2008#, 2))
         Assert.Equal(0, namDates.TimesMinus(dEnd, dStart, 0))
         Assert.Equal(0, namDates.TimesMinus(dEnd, dStart, 6))
     End Sub
