@@ -8,7 +8,8 @@ Public Class namFiles
     Public Shared Function ConfirmDir(ByVal cPFile As String) As Integer
         Dim nError As Integer = 1
         Dim l_Dir As String = System.IO.Path.GetDirectoryName(cPFile)
-        If Not System.IO.Directory.Exists(l_Dir) Then
+        ' A bare file name has no folder part and is written in the current folder.
+        If l_Dir <> "" AndAlso Not System.IO.Directory.Exists(l_Dir) Then
             Dim di As System.IO.DirectoryInfo = System.IO.Directory.CreateDirectory(l_Dir)
             If Not di.Exists Then nError = 0
         End If
@@ -23,12 +24,13 @@ Public Class namFiles
         Dim l_Value As Integer = 0
         Try
             ' FileMode.Create overwrites an existing file.
-            Dim stream As New IO.FileStream(cPFile, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            Dim bw As New IO.BinaryWriter(stream)
-            bw.Write(aBinary)
-            bw.Flush() '刷新写入内容
-            bw.Close()
-            stream.Close()
+            Using stream As New IO.FileStream(cPFile, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+                Dim bw As New IO.BinaryWriter(stream)
+                bw.Write(aBinary)
+                bw.Flush() '刷新写入内容
+                bw.Close()
+                stream.Close()
+            End Using
             l_Value = 1
         Catch ex As Exception
         End Try

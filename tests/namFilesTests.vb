@@ -20,6 +20,11 @@ Public Class namFilesTests
         Assert.Equal(5, cBinStr.Length)
         Assert.Equal(1, namFiles.BinStrToFile(cBinStr, cDir & "\c.bin"))
         Assert.Equal(aBytes, IO.File.ReadAllBytes(cDir & "\c.bin"))
+
+        ' A bare file name is written in the current folder.
+        Dim cBare As String = "dllCommoncj_" & Guid.NewGuid().ToString("N") & ".bin"
+        Assert.Equal(1, namFiles.BinaryToFile(aBytes, cBare))
+        IO.File.Delete(cBare)
     End Sub
 
     <Fact>
