@@ -27,13 +27,13 @@ Public Class namEnvironment
         Dim l_ErrMsg As String = ""
         Dim l_Ok As Boolean = True
         ' A trailing backslash is removed, so "C:\" is tested as "C:".
-        If cDirectory.Substring(cDirectory.Length - 1) = "\" Then
+        If cDirectory.EndsWith("\") Then
             cDirectory = cDirectory.Substring(0, cDirectory.Length - 1)
         End If
         Dim nLen As Integer = cDirectory.Length
-        ' A length of two or less, such as "C:", skips the full-path check and tries a probe file
-        ' directly.
-        If nLen <= 2 Then
+        ' A length of one or two, such as "C:", skips the full-path check and tries a probe file
+        ' directly. An empty path fails the full-path check.
+        If nLen > 0 AndAlso nLen <= 2 Then
             Try
                 Dim cFile As String = cDirectory + "\" + UniqueStr_1() + ".txt"
                 l_Ok = namStrings.StrToFile("a", cFile, False)
@@ -97,6 +97,7 @@ Public Class namEnvironment
         For i As Integer = 0 To families.Length - 1
             strFA.SetValue(families(i).Name, i)
         Next i
+        fonts.Dispose()
         Return strFA
     End Function
     '--随机生成Unique标识

@@ -13,8 +13,9 @@ Public Class namEnvironmentTests
     End Sub
 
     <Fact>
-    Public Sub DirWriteOkRefusesARelativePath()
+    Public Sub DirWriteOkRefusesARelativeOrEmptyPath()
         Assert.NotEqual("", namEnvironment.DirWriteOk("data\x"))
+        Assert.NotEqual("", namEnvironment.DirWriteOk(""))
         Assert.False(namEnvironment.DirWriteOk("data\x", False))
     End Sub
 
