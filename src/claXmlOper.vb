@@ -59,7 +59,10 @@ Public Class claXmlOper
             For I As Integer = 0 To nCount - 1
 
                 Dim lNod As System.Xml.XmlNode = lChilNodes.Item(I)
-                GetChilNodesAttr.SetValue(lNod.Attributes(cAttrName).Value, I)
+                ' A child without the attribute, such as a comment, keeps Nothing in its place.
+                If lNod.Attributes IsNot Nothing AndAlso lNod.Attributes(cAttrName) IsNot Nothing Then
+                    GetChilNodesAttr.SetValue(lNod.Attributes(cAttrName).Value, I)
+                End If
 
             Next
         Catch ex As Exception
@@ -108,7 +111,7 @@ Public Class claXmlOper
             Dim lChilNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cNodPath)
             lParNode.RemoveChild(lChilNode)
 
-            If lSourFile Then UpdateXmlFile()
+            If lSourFile Then DeleNode = UpdateXmlFile()
         Catch ex As Exception
             DeleNode = ex.Message
         End Try
@@ -127,7 +130,7 @@ Public Class claXmlOper
             Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cChilNodeName)
             lParNode.ReplaceChild(oldNode, lFoundNode)
 
-            If lSourFile Then UpdateXmlFile()
+            If lSourFile Then ChangeNodeVal = UpdateXmlFile()
         Catch ex As Exception
             ChangeNodeVal = ex.Message
         End Try
@@ -151,7 +154,7 @@ Public Class claXmlOper
             Dim cChilNodeName As String = namStrings.GetLastFgfLeft(cNodPath, "/")
             Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cChilNodeName)
             lParNode.ReplaceChild(oldNode, lFoundNode)
-            If lSourFile Then UpdateXmlFile()
+            If lSourFile Then ChangeAttrVal = UpdateXmlFile()
 
         Catch ex As Exception
             ChangeAttrVal = ex.Message
@@ -174,7 +177,7 @@ Public Class claXmlOper
             lParNode.AppendChild(lChilNode)
 
 
-            If lSourFile Then UpdateXmlFile()
+            If lSourFile Then AddNewNode = UpdateXmlFile()
         Catch ex As Exception
             AddNewNode = ex.Message
         End Try
@@ -199,7 +202,7 @@ Public Class claXmlOper
             Next
             lParNode.AppendChild(lChilNode)
 
-            If lSourFile Then UpdateXmlFile()
+            If lSourFile Then AddNewNode = UpdateXmlFile()
         Catch ex As Exception
             AddNewNode = ex.Message
         End Try

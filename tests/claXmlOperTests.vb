@@ -17,6 +17,8 @@ Public Class claXmlOperTests
         Assert.Equal({"1", "2"}, oXml.GetChilNodesAttr("/root", "id"))
         Assert.Equal({"1", "2"}, oXml.GetChilNodesAttr(oXml.zo_Document.DocumentElement, "id"))
         Assert.Equal("/root/item", oXml.GetNodPath("/root", 1))
+        oXml.zo_Document.DocumentElement.PrependChild(oXml.zo_Document.CreateComment("c"))
+        Assert.Equal({Nothing, "1", "2"}, oXml.GetChilNodesAttr("/root", "id"))
     End Sub
 
     <Fact>
@@ -33,6 +35,7 @@ Public Class claXmlOperTests
         Assert.Equal({"z", "n", ""}, oSaved.GetChilNodesVal("/root"))
         Assert.Equal("9", oSaved.GetAttrVal("/root/item", "id"))
         Assert.Equal("x", oSaved.GetAttrVal("/root/tag", "k"))
+        Assert.Equal({Nothing, Nothing, "x"}, oSaved.GetChilNodesAttr("/root", "k"))
     End Sub
 
     <Fact>
@@ -50,5 +53,16 @@ Public Class claXmlOperTests
         Assert.NotEqual("", oXml.ChangeAttrVal("/root/item", New String(,) {{"none", "1"}}, False))
         Assert.NotEqual("", oXml.DeleNode("/root/none", False))
         Assert.NotEqual("", oXml.AddNewNode("/none/x", "v", False))
+
+        ' A save that fails, here to a path that is now a folder, gives its message.
+        Dim cFile As String = NewXmlFile()
+        Dim oUnsaved As New claXmlOper(cFile)
+        IO.File.Delete(cFile)
+        IO.Directory.CreateDirectory(cFile)
+        Assert.NotEqual("", oUnsaved.DeleNode("/root/item[1]", True))
+        Assert.NotEqual("", oUnsaved.ChangeNodeVal("/root/item", "z", True))
+        Assert.NotEqual("", oUnsaved.ChangeAttrVal("/root/item", New String(,) {{"id", "9"}}, True))
+        Assert.NotEqual("", oUnsaved.AddNewNode("/root/note", "n", True))
+        Assert.NotEqual("", oUnsaved.AddNewNode("/root/tag", New String(,) {{"k", "x"}}, True))
     End Sub
 End Class
