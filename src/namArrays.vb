@@ -33,7 +33,8 @@ Public Class namArrays
             While True
 
                 cTemp = namStrings.GetFgfLeft(cTemp2, cFgf).Trim
-                If cTemp Is Nothing OrElse cTemp = "" Then
+                ' An empty part before a separator stays an element; only the last part has none.
+                If cTemp = "" AndAlso (cFgf = "" OrElse cTemp2.IndexOf(cFgf, StringComparison.CurrentCultureIgnoreCase) < 0) Then
                     cTemp = cTemp2.Trim
                     cTemp2 = ""
                 End If
@@ -101,7 +102,7 @@ Public Class namArrays
             If aArra IsNot Nothing Then
                 For i As Integer = 0 To aArra.Length - 1
                     If lSpace Then
-                        If aArra(i).ToString.Length > 0 Then
+                        If Convert.ToString(aArra(i)).Length > 0 Then
                             cStri = cStri & aArra(i).ToString.Trim & vbCrLf
                         End If
                     Else
@@ -130,14 +131,14 @@ Public Class namArrays
             Select Case nFlag
                 Case 1
                     For i As Integer = 0 To CInt(aArra.Length - 1)
-                        If cStri.ToUpper = aArra(i).ToString.ToUpper Then
+                        If cStri.ToUpper = Convert.ToString(aArra(i)).ToUpper Then
                             Return i
                         End If
                     Next
 
                 Case 11
                     For i As Integer = 0 To aArra.Length - 1
-                        If aArra(i).ToString.IndexOf(cStri, System.StringComparison.CurrentCultureIgnoreCase) >= 0 Then
+                        If Convert.ToString(aArra(i)).IndexOf(cStri, System.StringComparison.CurrentCultureIgnoreCase) >= 0 Then
                             Return i
                         End If
                     Next

@@ -135,6 +135,7 @@ Public Class namStrings
         Dim cText As String
         Dim oFi As New System.IO.FileInfo(cFile)
         Dim nTextByteCount As Integer
+        If Not oFi.Exists Then Return Nothing
         nTextByteCount = CInt(oFi.Length) ''//纯文本文件不会超出2G大小
 
         ''//超出1M的文件不做安全转换

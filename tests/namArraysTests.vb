@@ -7,6 +7,7 @@ Public Class namArraysTests
         Dim aParts As String() = namArrays.StriToArra(" a, b ,c ", ",")
         Assert.Equal({"a", "b", "c"}, aParts)
         Assert.Equal("a;b;c", namArrays.ArraToStri(aParts, ";"))
+        Assert.Equal({"a", "", "b"}, namArrays.StriToArra("a,,b", ","))
         Assert.Null(namArrays.StriToArra("  ", ","))
         Assert.Equal("", namArrays.ArraToStri(Nothing, ";"))
     End Sub
