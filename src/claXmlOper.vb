@@ -106,8 +106,8 @@ Public Class claXmlOper
     Public Function DeleNode(ByVal cNodPath As String, ByVal lSourFile As Boolean) As String
         DeleNode = ""
         Try
-            Dim cChilNodeName As String = namStrings.GetLastFgfLeft(cNodPath, "/")
-            Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cChilNodeName)
+            Dim cParNode As String = namStrings.GetLastFgfLeft(cNodPath, "/")
+            Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cParNode)
             Dim lChilNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cNodPath)
             lParNode.RemoveChild(lChilNode)
 
@@ -119,16 +119,16 @@ Public Class claXmlOper
     End Function
 
     Public Function ChangeNodeVal(ByVal cNodPath As String, ByVal cNodeVal As String, ByVal lSourFile As Boolean) As String
-        Dim oldNode As System.Xml.XmlNode
+        Dim newNode As System.Xml.XmlNode
         ChangeNodeVal = ""
         Try
             Dim lFoundNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cNodPath)
-            oldNode = lFoundNode.Clone
-            oldNode.InnerText = cNodeVal
+            newNode = lFoundNode.Clone
+            newNode.InnerText = cNodeVal
 
-            Dim cChilNodeName As String = namStrings.GetLastFgfLeft(cNodPath, "/")
-            Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cChilNodeName)
-            lParNode.ReplaceChild(oldNode, lFoundNode)
+            Dim cParNode As String = namStrings.GetLastFgfLeft(cNodPath, "/")
+            Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cParNode)
+            lParNode.ReplaceChild(newNode, lFoundNode)
 
             If lSourFile Then ChangeNodeVal = UpdateXmlFile()
         Catch ex As Exception
@@ -145,15 +145,15 @@ Public Class claXmlOper
             Dim cAttributeValue As String
             Dim lFoundNode As System.Xml.XmlNode
             lFoundNode = zo_Document.SelectSingleNode(cNodPath)
-            Dim oldNode As System.Xml.XmlNode = lFoundNode.Clone
+            Dim newNode As System.Xml.XmlNode = lFoundNode.Clone
             For I As Integer = 0 To arrAttributes.GetLength(0) - 1
                 cAttributeName = arrAttributes(I, 0)
                 cAttributeValue = arrAttributes(I, 1).ToString.Trim
-                oldNode.Attributes(cAttributeName).Value = cAttributeValue
+                newNode.Attributes(cAttributeName).Value = cAttributeValue
             Next
-            Dim cChilNodeName As String = namStrings.GetLastFgfLeft(cNodPath, "/")
-            Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cChilNodeName)
-            lParNode.ReplaceChild(oldNode, lFoundNode)
+            Dim cParNode As String = namStrings.GetLastFgfLeft(cNodPath, "/")
+            Dim lParNode As System.Xml.XmlNode = zo_Document.SelectSingleNode(cParNode)
+            lParNode.ReplaceChild(newNode, lFoundNode)
             If lSourFile Then ChangeAttrVal = UpdateXmlFile()
 
         Catch ex As Exception
