@@ -28,7 +28,7 @@ Public Class namDates
         Try
             ' The round trip through ToString keeps only the whole seconds the default format
             ' prints. If it fails, Nothing gives the Date default 0001-01-01.
-            Return CType(CType(dTime.ToString, String), Date)
+            Return CType(dTime.ToString, Date)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -37,10 +37,8 @@ Public Class namDates
         '--将一个日期中的毫秒部分抛弃
         '-- i.toString获得字符串，由于系统设置的DateTime.toString是长型的，因此保留秒部分。
 
-        Dim di As Date
         Try
-            di = CType(CType(cTime, String), Date)
-            Return di
+            Return CType(cTime, Date)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -63,10 +61,9 @@ Public Class namDates
         '--from 2009-3-2 9:30:55  to 2009-3-2
         Dim DateStr As String = "1961-11-12"
         Try
-            Dim timeStr As String = dTime.Year.ToString + "-" + _
+            DateStr = dTime.Year.ToString + "-" + _
                 dTime.Month.ToString + "-" + _
                 dTime.Day.ToString
-            DateStr = timeStr
         Catch ex As Exception
         End Try
         Return DateStr
@@ -81,15 +78,15 @@ Public Class namDates
                                 ByVal nFlag As Integer) As Integer
         Dim nTemp As Integer = 0
         Try
-            Dim Y1, Y2, M1, M2, D1, D2, Mi1, Mi2, S1, S2 As Integer
+            Dim Y1, Y2, D1, D2, H1, H2, Mi1, Mi2, S1, S2 As Integer
             Y1 = tTimeStart.Year
-            M1 = tTimeStart.DayOfYear
-            D1 = tTimeStart.Hour
+            D1 = tTimeStart.DayOfYear
+            H1 = tTimeStart.Hour
             Mi1 = tTimeStart.Minute
             S1 = tTimeStart.Second
             Y2 = tTimeEnd.Year
-            M2 = tTimeEnd.DayOfYear
-            D2 = tTimeEnd.Hour
+            D2 = tTimeEnd.DayOfYear
+            H2 = tTimeEnd.Hour
             Mi2 = tTimeEnd.Minute
             S2 = tTimeEnd.Second
             Dim nYearDays As Integer = (New Date(Y2, 1, 1) - New Date(Y1, 1, 1)).Days
@@ -98,13 +95,13 @@ Public Class namDates
                     ' Only the years are compared, so 2009-12-31 to 2010-1-1 gives 1.
                     nTemp = Y2 - Y1
                 Case 2 '日
-                    nTemp = nYearDays + (M2 - M1)
+                    nTemp = nYearDays + (D2 - D1)
                 Case 3 '小时
-                    nTemp = (nYearDays + (M2 - M1)) * 24 + (D2 - D1)
+                    nTemp = (nYearDays + (D2 - D1)) * 24 + (H2 - H1)
                 Case 4 '分钟
-                    nTemp = ((nYearDays + (M2 - M1)) * 24 + (D2 - D1)) * 60 + (Mi2 - Mi1)
+                    nTemp = ((nYearDays + (D2 - D1)) * 24 + (H2 - H1)) * 60 + (Mi2 - Mi1)
                 Case 5 '秒
-                    nTemp = (((nYearDays + (M2 - M1)) * 24 + (D2 - D1)) * 60 + (Mi2 - Mi1)) * 60 + _
+                    nTemp = (((nYearDays + (D2 - D1)) * 24 + (H2 - H1)) * 60 + (Mi2 - Mi1)) * 60 + _
                         (S2 - S1)
             End Select
         Catch ex As Exception
