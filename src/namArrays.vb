@@ -2,16 +2,13 @@ Public Class namArrays
     Public Shared Function ArrToFile(ByVal aExpression As System.Array, ByVal cFileName As String, ByVal lAdditive As Boolean) As Boolean
         If aExpression Is Nothing OrElse aExpression.Length <= 0 Then Return False
 
-        Dim lResult As Boolean = True
         Dim cContent As String = ""
 
         For i As Integer = 0 To aExpression.GetLength(0) - 1
             cContent = cContent & aExpression(i) & vbCrLf
         Next
 
-        lResult = namStrings.StrToFile(cContent, cFileName, lAdditive)
-
-        Return lResult
+        Return namStrings.StrToFile(cContent, cFileName, lAdditive)
     End Function
     Public Shared Function FileToArr(ByVal cFileName As String, ByVal lSpace As Boolean) As System.Array
 
@@ -130,7 +127,7 @@ Public Class namArrays
 
             Select Case nFlag
                 Case 1
-                    For i As Integer = 0 To CInt(aArra.Length - 1)
+                    For i As Integer = 0 To aArra.Length - 1
                         If cStri.ToUpper = Convert.ToString(aArra(i)).ToUpper Then
                             Return i
                         End If

@@ -29,7 +29,7 @@ Public Class namStrings
         d = ""
         i = FgfStr.IndexOf(cFgf, StringComparison.CurrentCultureIgnoreCase)
         If i >= 0 Then
-            d = FgfStr.Substring(CInt(i + cFgf.Length))
+            d = FgfStr.Substring(i + cFgf.Length)
         End If
         Return d
     End Function
@@ -55,7 +55,7 @@ Public Class namStrings
         d = ""
         i = FgfStr.LastIndexOf(cFgf, StringComparison.CurrentCultureIgnoreCase)
         If i >= 0 Then
-            d = FgfStr.Substring(CInt(i + cFgf.Length))
+            d = FgfStr.Substring(i + cFgf.Length)
         End If
         Return d
     End Function
@@ -215,7 +215,7 @@ Public Class namStrings
     End Function
 
     ''//传入 nMode 1, 执行atc, 0, 执行 ratc
-    Private Shared Function __at(ByVal cSearchFor As String, ByVal cSearchIn As String,
+    Private Shared Function AtOrRAt(ByVal cSearchFor As String, ByVal cSearchIn As String,
                                  ByVal nOccurence As Integer, ByVal nMode As Integer) As Integer
 
         Dim i, occ, npos As Integer
@@ -246,7 +246,7 @@ Public Class namStrings
 
             ''//已搜索到指定数量匹配,退出for
             If occ = nOccurence Then
-                __at = npos
+                AtOrRAt = npos
                 Exit Function
             End If
 
@@ -269,12 +269,12 @@ Public Class namStrings
 
     ''//不区分大小写取搜索特定字符串的位置
     Public Shared Function AtC(ByVal cSearchFor As String, ByVal cSearchIn As String, ByVal nOccurence As Integer) As Integer
-        Return __at(cSearchFor.ToLower(), cSearchIn.ToLower(), nOccurence, 1)
+        Return AtOrRAt(cSearchFor.ToLower(), cSearchIn.ToLower(), nOccurence, 1)
     End Function
 
     ''//不区分大小写取搜索特定字符串的位置
     Public Shared Function RAtC(ByVal cSearchFor As String, ByVal cSearchIn As String, ByVal nOccurence As Integer) As Integer
-        Return __at(cSearchFor.ToLower(), cSearchIn.ToLower(), nOccurence, 0)
+        Return AtOrRAt(cSearchFor.ToLower(), cSearchIn.ToLower(), nOccurence, 0)
     End Function
 
 
