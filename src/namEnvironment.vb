@@ -44,10 +44,10 @@ Public Class namEnvironment
         Else
             '--该语句对writeable盘角色的host的没发现异常，但可能系统不兼容
             Try
-                Dim ckFullPath As String = Path.GetFullPath(cDirectory)
+                Dim cFullPath As String = Path.GetFullPath(cDirectory)
                 ' Relative or non-normalized paths such as "data\x" or "C:\a\..\b" differ from
                 ' their full path and are rejected.
-                If ckFullPath <> cDirectory Then
+                If cFullPath <> cDirectory Then
                     l_ErrMsg = cDirectory + vbCrLf + vbCrLf + _
                                     "该路径不是完整或有效的路径！" + vbCrLf + _
                                     "需变更路径。"
@@ -66,9 +66,9 @@ Public Class namEnvironment
                 If Not Directory.Exists(cDirectory) Then
                     Directory.CreateDirectory(cDirectory)
                 Else
-                    Dim cmFile As String = cDirectory + "\" + UniqueStr_1() + ".txt"
-                    l_Ok = namStrings.StrToFile("a", cmFile, False)
-                    If l_Ok Then File.Delete(cmFile)
+                    Dim cFile As String = cDirectory + "\" + UniqueStr_1() + ".txt"
+                    l_Ok = namStrings.StrToFile("a", cFile, False)
+                    If l_Ok Then File.Delete(cFile)
                 End If
             Catch ex As Exception
                 l_Ok = False

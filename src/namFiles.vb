@@ -242,7 +242,7 @@ Public Class namFiles
         End If
     End Sub
     Public Shared Function z_ChecFileFree(ByVal cFile As String) As Integer
-        Dim cfn, cfnNew, cfPath, cFNTemp As String
+        Dim cfn, cfnNew, cfPath, cErrMsg As String
         Dim nError As Integer = 0
         ' A missing file returns 0, the same as a free file.
         If Not File.Exists(cFile) Then
@@ -251,15 +251,15 @@ Public Class namFiles
         cfPath = System.IO.Path.GetDirectoryName(cFile)
         cfn = System.IO.Path.GetFileName(cFile)
         cfnNew = namEnvironment.UniqueStr_1()
-        cFNTemp = ""
+        cErrMsg = ""
         Try
             ' A file held open by another process cannot be renamed, so a failed rename to a
             ' unique name marks it as in use. A successful rename is undone right after.
             My.Computer.FileSystem.RenameFile(cFile, cfnNew)
         Catch exp As Exception
-            cFNTemp = exp.Message
+            cErrMsg = exp.Message
         End Try
-        If cFNTemp = "" Then
+        If cErrMsg = "" Then
             Dim cFileNew As String = cfPath + "\" + cfnNew
             My.Computer.FileSystem.RenameFile(cFileNew, cfn)
         Else

@@ -151,10 +151,10 @@ Public Class namStrings
             ''//如文件前30字节中有ANSI控制字符,说明此文件不是文本文件
             Dim nCheck As Integer = 30
             If cText.Length < nCheck Then nCheck = cText.Length
-            Dim out As Integer
+            Dim nCode As Integer
             For i As Integer = 0 To nCheck - 1
-                out = AscW(cText.Substring(i, 1))
-                If out < 32 AndAlso out <> 13 AndAlso out <> 10 Then Return Nothing
+                nCode = AscW(cText.Substring(i, 1))
+                If nCode < 32 AndAlso nCode <> 13 AndAlso nCode <> 10 Then Return Nothing
             Next
         End If
 
@@ -164,7 +164,7 @@ Public Class namStrings
     ''//探测文本编码类型
     Public Shared Function GetTextEncoding(ByVal cFile As String) As Encoding
         Dim oFsrd As System.IO.FileStream
-        Dim l() As Byte = Nothing
+        Dim aBytes() As Byte = Nothing
         Dim b1, b2, b3 As Byte
 
         Try
@@ -178,20 +178,20 @@ Public Class namStrings
                 oFsrd.Close()
                 Return Nothing
             End If
-            ReDim l(nChkCount - 1)
-            oFsrd.Read(l, 0, nChkCount)
+            ReDim aBytes(nChkCount - 1)
+            oFsrd.Read(aBytes, 0, nChkCount)
             oFsrd.Close()
         Catch ex As Exception
 
         End Try
 
-        If l Is Nothing OrElse l.Length < 2 Then Return Nothing
-        b1 = l(0)
-        b2 = l(1)
+        If aBytes Is Nothing OrElse aBytes.Length < 2 Then Return Nothing
+        b1 = aBytes(0)
+        b2 = aBytes(1)
 
         If b1 = &HFE AndAlso b2 = &HFF Then Return Encoding.BigEndianUnicode
-        If l.Length >= 3 Then
-            b3 = l(2)
+        If aBytes.Length >= 3 Then
+            b3 = aBytes(2)
             ' FF FE followed by FF is not taken as UTF-16 little endian and falls through to the
             ' default.
             If b1 = &HFF AndAlso b2 = &HFE AndAlso b3 <> &HFF Then Return Encoding.Unicode
