@@ -114,9 +114,9 @@ Public Class namArrays
         Return cStri
     End Function
     Public Shared Function StrInArr(ByVal aArra As System.Array, ByVal cStri As String, ByVal nFlag As Integer) As Integer
-        'nFlag=0-é??éé??è?-1。?????????D?。?-1′?±íê??′?μ?-1。
-        'nFlag=1-á|???D?×3y。?????′?μ??·??:TRUE。
-        'nFlag=11-êy?Y?D????′óD?A??á|???D?×3y。?????′?μ??·??:TRUE。
+        'nFlag=0, or any flag but 1 and 11-the index of an exact match. Not found gives -1.
+        'nFlag=1-the index of an element equal to cStri, ignoring case.
+        'nFlag=11-the index of an element that contains cStri, ignoring case.
 
         StrInArr = -1
         If aArra Is Nothing OrElse aArra.Length = 0 Then Exit Function
