@@ -30,8 +30,8 @@ Public Class namArrays
             While True
 
                 cTemp = namStrings.GetFgfLeft(cTemp2, cFgf).Trim
-                ' An empty part before a separator stays an element; only the last part has none.
-                If cTemp = "" AndAlso (cFgf = "" OrElse cTemp2.IndexOf(cFgf, StringComparison.CurrentCultureIgnoreCase) < 0) Then
+                ' With no separator left, the rest is the last element; an empty part before one stays.
+                If cFgf = "" OrElse cTemp2.IndexOf(cFgf, StringComparison.CurrentCultureIgnoreCase) < 0 Then
                     cTemp = cTemp2.Trim
                     cTemp2 = ""
                 End If
