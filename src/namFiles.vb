@@ -29,7 +29,6 @@ Public Class namFiles
                 bw.Write(aBinary)
                 bw.Flush() '刷新写入内容
                 bw.Close()
-                stream.Close()
             End Using
             l_Value = 1
         Catch ex As Exception
